@@ -33,11 +33,7 @@ namespace SeltaVia {
 		[Fact]
 		public void UpdateThenFill() {
 			OrderSet set = new OrderSet();
-			OrderSetBase.OrderBase order = set.OrdersBase.AddOrderBase("Miller", new DateTime(2026, 3, 1), null);
-			set.OrderDetailsBase.AddOrderDetailBase(order, "Oak", 12, null);
-			set.OrderDetailsBase.AddOrderDetailBase(order, "Screws", 200, null);
-			order = set.OrdersBase.AddOrderBase("Baker", new DateTime(2026, 3, 2), null);
-			set.OrderDetailsBase.AddOrderDetailBase(order, "Pine", 4, null);
+			OrderSetBaseTests.TwoOrders(set);
 			set.Update();
 			foreach(OrderSet result in new OrderSet[] { set, Filled() }) {
 				Assert.Equal(2, result.OrdersBase.Count);

@@ -8,8 +8,7 @@ using Xunit;
 namespace SeltaVia {
     public class OrderSetBaseTests {
 		
-		private static OrderSetBase TwoOrders() {
-			OrderSetBase set = new OrderSetBase();
+		internal static OrderSetBase TwoOrders(OrderSetBase set) {
 			OrderSetBase.OrderBase order = set.OrdersBase.AddOrderBase("Miller", new DateTime(2026, 3, 1), null);
 			set.OrderDetailsBase.AddOrderDetailBase(order, "Oak", 12, null);
 			set.OrderDetailsBase.AddOrderDetailBase(order, "Screws", 200, null);
@@ -27,7 +26,7 @@ namespace SeltaVia {
 		
 		[Fact]
 		public void RecordsOrdersAndItems() {
-			OrderSetBase set = TwoOrders();
+			OrderSetBase set = TwoOrders(new OrderSetBase());
 			Assert.Equal(-2, set.OrdersBase[1].Id);
 			Assert.Equal(new DateTime(2026, 3, 2), set.OrdersBase.FindById(-2).OrderDate);
 			Assert.Equal(200, set.OrderDetailsBase.FindById(-2).Amount);
@@ -38,7 +37,7 @@ namespace SeltaVia {
 		
 		[Fact]
 		public void DeletingAnOrderDeletesItsItems() {
-			OrderSetBase set = TwoOrders();
+			OrderSetBase set = TwoOrders(new OrderSetBase());
 			set.AcceptChanges();
 			set.OrdersBase.FindById(-1).Delete();
 			set.AcceptChanges();
@@ -48,7 +47,7 @@ namespace SeltaVia {
 		
 		[Fact]
 		public void RaisesTypedEvents() {
-			OrderSetBase set = TwoOrders();
+			OrderSetBase set = TwoOrders(new OrderSetBase());
 			OrderSetBase.OrderBaseChangeEvent changed = null;
 			OrderSetBase.OrderDetailBaseChangeEvent deleting = null;
 			set.OrdersBase.OrderBaseChanged += (sender, e) => changed = e;
@@ -64,7 +63,7 @@ namespace SeltaVia {
 		
 		[Fact]
 		public void TimestampNeverSetIsNull() {
-			OrderSetBase set = TwoOrders();
+			OrderSetBase set = TwoOrders(new OrderSetBase());
 			Assert.True(set.OrdersBase[0].IsTimestampNull());
 			Assert.Throws<StrongTypingException>(() => set.OrdersBase[0].Timestamp);
 			Assert.True(set.OrderDetailsBase[0].IsTimestampNull());
@@ -73,7 +72,7 @@ namespace SeltaVia {
 		
 		[Fact]
 		public void CloneHasItsOwnEmptyTables() {
-			OrderSetBase set = TwoOrders();
+			OrderSetBase set = TwoOrders(new OrderSetBase());
 			OrderSetBase clone = (OrderSetBase) set.Clone();
 			Assert.NotSame(set.OrdersBase, clone.OrdersBase);
 			Assert.Same(clone.Tables["Orders"], clone.OrdersBase);
@@ -87,7 +86,7 @@ namespace SeltaVia {
 		public void XmlRoundTripKeepsOrdersAndItems() {
 			XmlSerializer serializer = new XmlSerializer(typeof(OrderSetBase));
 			StringWriter writer = new StringWriter();
-			serializer.Serialize(writer, TwoOrders());
+			serializer.Serialize(writer, TwoOrders(new OrderSetBase()));
 			AssertTwoOrders((OrderSetBase) serializer.Deserialize(new StringReader(writer.ToString())));
 		}
 		
@@ -95,7 +94,7 @@ namespace SeltaVia {
 		public void BinaryRoundTripKeepsOrdersAndItems() {
 			BinaryFormatter formatter = new BinaryFormatter();
 			MemoryStream stream = new MemoryStream();
-			formatter.Serialize(stream, TwoOrders());
+			formatter.Serialize(stream, TwoOrders(new OrderSetBase()));
 			stream.Position = 0;
 			AssertTwoOrders((OrderSetBase) formatter.Deserialize(stream));
 		}
