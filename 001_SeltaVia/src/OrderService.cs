@@ -71,6 +71,8 @@ namespace SeltaVia {
 		private void Update(DataTable store, DataTable changes) {
 			DataRow row;
 			DataRow stored;
+			int id = store.Columns["Id"].Ordinal;
+			int timestamp = store.Columns["Timestamp"].Ordinal;
 			for (int i = 0; i < changes.Rows.Count; i++) {
 				row = changes.Rows[i];
 				if (row.RowState == DataRowState.Unchanged) {
@@ -100,18 +102,18 @@ namespace SeltaVia {
 					foreach(DataColumn c in store.Columns) {
 						values[c.Ordinal] = row[c.ColumnName];
 					}
-					values[store.Columns["Timestamp"].Ordinal] = Guid.NewGuid().ToByteArray();
+					values[timestamp] = Guid.NewGuid().ToByteArray();
 					if (stored == null) {
 						object max = store.Compute("Max(Id)", null);
-						values[store.Columns["Id"].Ordinal] = (max is DBNull ? 0 : (int) max) + 1;
+						values[id] = (max is DBNull ? 0 : (int) max) + 1;
 						store.Rows.Add(values);
 						// The caller's Id stays the original value, so its Merge finds the row.
 						row.AcceptChanges();
 					} else {
 						stored.ItemArray = values;
 					}
-					row["Id"] = values[store.Columns["Id"].Ordinal];
-					row["Timestamp"] = values[store.Columns["Timestamp"].Ordinal];
+					row["Id"] = values[id];
+					row["Timestamp"] = values[timestamp];
 				} catch (DataException e) {
 					row.RowError = e.Message;
 				}
