@@ -10,9 +10,7 @@ namespace SeltaVia {
 			base.InitClass();
 			
 			DataColumn c;
-			DataTable t;
-			foreach(DataTable tmp_loopVar_0 in this.Tables) {
-				t = tmp_loopVar_0;
+			foreach(DataTable t in this.Tables) {
                 // Every table must have a Timestamp column; otherwise the indexer returns null and
                 // this line throws.
                 t.Columns["Timestamp"].ColumnMapping = MappingType.Hidden;
@@ -70,10 +68,8 @@ namespace SeltaVia {
 	                if (!(this.HasErrors)) {
 	                    this.AcceptChanges();
 	                } else {
-	                    DataTable t;
 	                    DataRow r;
-	                    foreach(DataTable tmp_loopVar_1 in this.Tables) {
-							t = tmp_loopVar_1;
+	                    foreach(DataTable t in this.Tables) {
 							// A table with no errors is accepted whole. In a table with errors,
 							// only the rows without errors are accepted, so the failed rows stay
 							// pending and can be sent again.
